@@ -166,6 +166,12 @@ Partial Public Class MainWindow
     ''' EXCELシートをタイルに変換
     ''' </summary>
     Private Async Sub ButtonProgress_Click(sender As Object, e As RoutedEventArgs) Handles ButtonProgress.Click
+        ' 変換中はキャンセル
+        If Me._converting Then
+            Me._cancell.Cancel()
+            Return
+        End If
+
         ' キャンセル可能状態にする
         Me._cancell = New CancellationTokenSource()
 
@@ -174,7 +180,7 @@ Partial Public Class MainWindow
         Me.ButtonProgress.IsEnabled = False
         Me.ButtonProgress.Content = "Cancell"
         Me.ButtonProgress.IsEnabled = True
-        If Not NativeMethods.IsWindowsTaskbarSupported() Then
+        If NativeMethods.IsWindowsTaskbarSupported() Then
             TaskbarManager.Instance().SetProgressValue(Me.ProgressConvert.Value, Me.ProgressConvert.Maximum)
         End If
 
@@ -204,7 +210,7 @@ Partial Public Class MainWindow
                              Me.ButtonProgress.IsEnabled = False
                          End If
                      End Sub
-                     ))
+                     ), Me._cancell.Token)
         Finally
             ' 変換中に終えた
             Me._converting = False
@@ -214,7 +220,7 @@ Partial Public Class MainWindow
             Me.ButtonProgress.IsEnabled = False
             Me.ButtonProgress.Content = "Change"
             Me.ButtonProgress.IsEnabled = True
-            If Not NativeMethods.IsWindowsTaskbarSupported() Then
+            If NativeMethods.IsWindowsTaskbarSupported() Then
                 TaskbarManager.Instance().SetProgressValue(Me.ProgressConvert.Value, Me.ProgressConvert.Maximum)
             End If
         End Try

@@ -1,4 +1,4 @@
-Imports ExcelImageConv.PictureModel
+Imports ExcelImageConv.Model.PictureModel
 Imports System.Drawing
 Imports System.Threading
 

@@ -27,7 +27,7 @@ Public Class ExcelCanvasNetOffice
     Private Const HEIGHT_CORRECTION_EXCEL15 = 0.75
     Private Const HEIGHT_CORRECTION_EXCEL14 = 0.75
 
-    Private _app As Application
+    Private _app As NetOffice.ExcelApi.Application
     Private _wb As Workbook
     Private _ws As Worksheet
     Private _cellWidth As Integer
@@ -107,7 +107,7 @@ Public Class ExcelCanvasNetOffice
 
     Private Sub Initialize()
         Try
-            _app = New Application()
+            _app = New NetOffice.ExcelApi.Application()
         Catch nex As ArgumentException
             Throw New MessageShowException(My.Resources.ApplicationResource.ExcelCanvasNetOfficeCreateError)
         End Try

@@ -447,6 +447,15 @@ Namespace My.Resources
         '''<summary>
         '''  ローカライズされた文字列を検索します。
         '''</summary>
+        Public Shared ReadOnly Property MainWindowSettingTitle() As String
+            Get
+                Return ResourceManager.GetString("MainWindowSettingTitle", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  ローカライズされた文字列を検索します。
+        '''</summary>
         Public Shared ReadOnly Property MainWindowSettingToolTip() As String
             Get
                 Return ResourceManager.GetString("MainWindowSettingToolTip", resourceCulture)
