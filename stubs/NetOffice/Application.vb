@@ -1,5 +1,5 @@
 ' Replacement for NetOffice and Excel: this Application starts no Excel. Its workbooks are .xlsx
-' files read and written through ClosedXML.
+' files read and written through EPPlus.
 Namespace ExcelApi
 
     Public Class Application

@@ -1,5 +1,6 @@
-' Replacement for NetOffice and Excel: opens and creates .xlsx workbooks through ClosedXML.
-Imports ClosedXML.Excel
+' Replacement for NetOffice and Excel: opens and creates .xlsx workbooks through EPPlus.
+Imports System.IO
+Imports OfficeOpenXml
 
 Namespace ExcelApi
 
@@ -9,13 +10,13 @@ Namespace ExcelApi
         ''' A new workbook with one sheet.
         ''' </summary>
         Public Function Add() As Workbook
-            Dim book As New XLWorkbook()
-            book.AddWorksheet("Sheet1")
-            Return New Workbook(book)
+            Dim package As New ExcelPackage()
+            package.Workbook.Worksheets.Add("Sheet1")
+            Return New Workbook(package)
         End Function
 
         Public Function Open(fileName As String) As Workbook
-            Return New Workbook(New XLWorkbook(fileName))
+            Return New Workbook(New ExcelPackage(New FileInfo(fileName)))
         End Function
     End Class
 End Namespace

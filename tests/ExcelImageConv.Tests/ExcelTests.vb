@@ -1,3 +1,4 @@
+Imports System.Drawing
 Imports System.Drawing.Imaging
 Imports System.IO
 Imports System.Threading
@@ -36,6 +37,35 @@ Public Class ExcelTests
     End Function
 
     <Fact>
+    Public Async Function RepeatedColoursFillEveryCellOfTheirList() As Task
+        Dim folder As String = NewFolder()
+        Dim source As String = Path.Combine(folder, "from.png")
+        Using bmp As New Bitmap(4, 2, PixelFormat.Format24bppRgb)
+            For y As Integer = 0 To 1
+                For x As Integer = 0 To 3
+                    bmp.SetPixel(x, y, If((x + y) Mod 2 = 0, Color.Red, Color.Blue))
+                Next
+            Next
+            bmp.Save(source, ImageFormat.Png)
+        End Using
+        Dim target As String = Path.Combine(folder, "to.xlsx")
+
+        Using model As New PictureModel(source, target, 20, 20)
+            Assert.True(Await model.InitializeAndCheckSize())
+            Await ConvertInOrder(model, Nothing, CancellationToken.None)
+        End Using
+
+        Using book As New XLWorkbook(target)
+            For y As Integer = 0 To 1
+                For x As Integer = 0 To 3
+                    Dim expected As Color = If((x + y) Mod 2 = 0, Color.Red, Color.Blue)
+                    Assert.Equal(expected.ToArgb(), book.Worksheet(1).Cell(y + 1, x + 1).Style.Fill.BackgroundColor.Color.ToArgb())
+                Next
+            Next
+        End Using
+    End Function
+
+    <Fact>
     Public Async Function WorkbookToPicture() As Task
         Dim folder As String = NewFolder()
         Dim source As String = Path.Combine(folder, "from.xlsx")
@@ -46,6 +76,8 @@ Public Class ExcelTests
                     sheet.Cell(y + 1, x + 1).Style.Fill.BackgroundColor = XLColor.FromColor(PixelColor(y, x))
                 Next
             Next
+            ' Accent1 lighter 40%, as Excel's palette writes it: Excel shows 95B3D7.
+            sheet.Cell(4, 5).Style.Fill.BackgroundColor = XLColor.FromTheme(XLThemeColor.Accent1, 0.39997558519241921)
             book.SaveAs(source)
         End Using
         Dim target As String = Path.Combine(folder, "to.png")
@@ -55,7 +87,7 @@ Public Class ExcelTests
             Await ConvertInOrder(model, Nothing, CancellationToken.None)
         End Using
 
-        AssertPicture(target, 5, 4)
+        AssertPicture(target, 5, 4, Function(y, x) If(y = 3 AndAlso x = 4, Color.FromArgb(&H95, &HB3, &HD7), PixelColor(y, x)))
     End Function
 
     <Fact>

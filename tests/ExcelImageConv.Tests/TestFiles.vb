@@ -36,14 +36,17 @@ Friend Module TestFiles
     End Function
 
     ''' <summary>
-    ''' The saved picture has the size given and the pixels of PixelColor.
+    ''' The saved picture has the size given and the pixels of PixelColor, or of expected where given.
     ''' </summary>
-    Friend Sub AssertPicture(filePath As String, width As Integer, height As Integer)
+    Friend Sub AssertPicture(filePath As String, width As Integer, height As Integer, Optional expected As Func(Of Integer, Integer, Color) = Nothing)
+        If expected Is Nothing Then
+            expected = AddressOf PixelColor
+        End If
         Using saved As New Bitmap(filePath)
             Assert.Equal(New Size(width, height), saved.Size)
             For y As Integer = 0 To height - 1
                 For x As Integer = 0 To width - 1
-                    Assert.Equal(PixelColor(y, x).ToArgb(), saved.GetPixel(x, y).ToArgb())
+                    Assert.Equal(expected(y, x).ToArgb(), saved.GetPixel(x, y).ToArgb())
                 Next
             Next
         End Using
