@@ -46,8 +46,9 @@ Namespace ExcelApi
             End Get
             Set(value As Object)
                 Dim packed As Integer = CInt(value)
-                _cells.Style.Fill.PatternType = ExcelFillStyle.Solid
-                _cells.Style.Fill.BackgroundColor.SetColor(System.Drawing.Color.FromArgb(packed Mod 256, (packed \ 256) Mod 256, (packed \ 65536) Mod 256))
+                Dim fill As ExcelFill = _cells.Style.Fill
+                fill.PatternType = ExcelFillStyle.Solid
+                fill.BackgroundColor.SetColor(System.Drawing.Color.FromArgb(packed Mod 256, (packed \ 256) Mod 256, (packed \ 65536) Mod 256))
             End Set
         End Property
 
