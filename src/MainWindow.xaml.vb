@@ -187,14 +187,17 @@ Partial Public Class MainWindow
         ' 変換中に変える
         Me._converting = True
 
-        ' Integer.Parse throws on empty or non-numeric tile sizes. There is no Catch, so that
-        ' error and any conversion error propagate. Finally still resets the button and progress
-        ' bar first.
+        ' An empty or non-numeric tile size is passed as 0, which ConverttoCell reports to the user.
+        ' There is no Catch, so any conversion error propagates. Finally still resets the button
+        ' and progress bar first.
+        Dim cellHeight As Integer, cellWidth As Integer
+        Integer.TryParse(Me.TextCellHeight.Text, cellHeight)
+        Integer.TryParse(Me.TextCellWidth.Text, cellWidth)
         Try
             ' 変換処理
             Await ExcelConverttoCell.ConverttoCell(
                  Me.TextFrom.Text, Me.TextTo.Text,
-                 Integer.Parse(Me.TextCellHeight.Text), Integer.Parse(Me.TextCellWidth.Text),
+                 cellHeight, cellWidth,
                  New Action(Of ProgressModel)(
                      Sub(value As ProgressModel)
                          ' 進捗度合い設定

@@ -20,8 +20,9 @@ Public Class UnhandledErrorWindow
         ' If the stock error icon cannot be loaded, the image is left empty so the details still
         ' appear.
         Try
-            Dim iconBmp = GetLargeIcon(SHSTOCKICONID.SIID_ERROR).ToBitmap
-            imgIcon.Source = GetImageSource(iconBmp)
+            Using errorIcon = GetLargeIcon(SHSTOCKICONID.SIID_ERROR), iconBmp = errorIcon.ToBitmap
+                imgIcon.Source = GetImageSource(iconBmp)
+            End Using
         Catch ex As Exception
             imgIcon.Source = Nothing
         End Try

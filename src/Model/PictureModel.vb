@@ -69,7 +69,7 @@ Public Class PictureModel
     ''' The default limit is 62,500 pixels, e.g. 250 by 250.
     ''' </summary>
     Public Function CheckPixelCount() As Boolean
-        If CType(_fromData.Height * _fromData.Width, Integer) <= My.Settings.PixelsUpperLimit Then
+        If CLng(_fromData.Height) * _fromData.Width <= My.Settings.PixelsUpperLimit Then
             Return True
         Else
             Return False

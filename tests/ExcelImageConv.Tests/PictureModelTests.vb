@@ -1,7 +1,9 @@
+Imports System.Drawing
 Imports System.Drawing.Imaging
 Imports System.IO
 Imports System.Threading
 Imports ExcelImageConv.Model
+Imports ExcelImageConv.Model.Canvas
 Imports ExcelImageConv.Model.SpecialException
 Imports Xunit
 
@@ -22,6 +24,24 @@ Public Class PictureModelTests
 
         Assert.Equal(100, reports.Last())
         AssertPicture(target, 7, 5)
+    End Function
+
+    <Fact>
+    Public Async Function ConvertOntoAReadPictureSavesOverItsFile() As Task
+        Dim folder As String = NewFolder()
+        Dim source As String = DrawPicture(Path.Combine(folder, "from.png"), 4, 3, ImageFormat.Png)
+        Dim target As String = Path.Combine(folder, "to.bmp")
+        Using blank As New Bitmap(4, 3, PixelFormat.Format24bppRgb)
+            blank.Save(target, ImageFormat.Bmp)
+        End Using
+
+        Using fromCanvas As New BmpCamvas(), toCanvas As New BmpCamvas()
+            fromCanvas.ReadFile(source)
+            toCanvas.ReadFile(target)
+            Await toCanvas.Convert(Nothing, CancellationToken.None, New SynchronizationContext(), fromCanvas)
+        End Using
+
+        AssertPicture(target, 4, 3)
     End Function
 
     <Fact>

@@ -139,12 +139,14 @@ Namespace Model.Canvas
         ''' <remarks></remarks>
         Public Overrides Sub ReadFile(filePath As String)
             _createFilePath = filePath
-            _img = New Bitmap(filePath)
+            ' Read from a copy in memory, so the file is not held open and can be saved over.
+            _img = New Bitmap(New IO.MemoryStream(IO.File.ReadAllBytes(filePath)))
 
             ' The bits are locked in the file's own pixel format; the depth check below decides
-            ' whether that format is usable.
+            ' whether that format is usable. ReadWrite, so the edits SaveFile copies back reach the
+            ' bitmap.
             _bmpData = _img.LockBits(New Rectangle(0, 0, _img.Width, _img.Height),
-                                    ImageLockMode.ReadOnly, _img.PixelFormat)
+                                    ImageLockMode.ReadWrite, _img.PixelFormat)
 
             If 0 > _bmpData.Stride Then
                 _img.UnlockBits(_bmpData)
