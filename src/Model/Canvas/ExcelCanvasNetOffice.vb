@@ -42,7 +42,7 @@ Public Class ExcelCanvasNetOffice
     ''' Converts a 1-based column number to letters in bijective base 26, e.g. 1 -&gt; "A", 26 -&gt;
     ''' "Z", 28 -&gt; "AB". Numbers below 1 throw.
     ''' </summary>
-    Private Function GetColumnName2(pColumn As Integer) As String
+    Private Function GetColumnName(pColumn As Integer) As String
         Dim sColumn As Integer = 0
         Dim sColumnName As New StringBuilder()
 
@@ -74,12 +74,10 @@ Public Class ExcelCanvasNetOffice
     ''' Inverse of ColorToRGB for 0 to 16777215. For example, 65280 gives R=0, G=255, B=0. The
     ''' result is always opaque.
     ''' </summary>
-    Private Function RGBToColor(argb As Integer) As Drawing.Color
+    Private Function RGBToColor(color As Integer) As Drawing.Color
         Dim r As Byte
         Dim g As Byte
         Dim b As Byte
-
-        Dim color As Integer = argb
 
         r = CType(color Mod 256, Byte)
         g = CType(Math.Floor(color / 256) Mod 256, Byte)
@@ -94,12 +92,11 @@ Public Class ExcelCanvasNetOffice
     Private Function GetColorIndex(y As Integer, x As Integer) As Integer
         Dim res As Integer
 
-        Dim r As String
-        r = GetColumnName2(x + 1) & y + 1
+        Dim address As String
+        address = GetColumnName(x + 1) & y + 1
 
-        Using r2 As NetOffice.ExcelApi.Range = _ws.Range(r)
-            Dim color As Integer = r2.Interior.ColorIndex
-            res = color
+        Using cell As NetOffice.ExcelApi.Range = _ws.Range(address)
+            res = cell.Interior.ColorIndex
         End Using
 
         Return res
@@ -114,7 +111,7 @@ Public Class ExcelCanvasNetOffice
 
         ' Only version 14, or 15 and later, is accepted. Any other version throws here, before a
         ' workbook is opened or created.
-        Dim version As Single = CType(Single.Parse(_app.Version), Single)
+        Dim version As Single = Single.Parse(_app.Version)
         Select Case version
             Case Is >= 15
                 _cellCorrectionHeight = HEIGHT_CORRECTION_EXCEL15
@@ -161,12 +158,11 @@ Public Class ExcelCanvasNetOffice
     Public Overrides Function GetColor(y As Integer, x As Integer) As Drawing.Color
         Dim res As Drawing.Color
 
-        Dim r As String
-        r = GetColumnName2(x + 1) & y + 1
+        Dim address As String
+        address = GetColumnName(x + 1) & y + 1
 
-        Using r2 As NetOffice.ExcelApi.Range = _ws.Range(r)
-            Dim color As Integer = CInt(r2.Interior.Color) And 16777215
-            res = RGBToColor(CInt(r2.Interior.Color))
+        Using cell As NetOffice.ExcelApi.Range = _ws.Range(address)
+            res = RGBToColor(CInt(cell.Interior.Color))
         End Using
 
         Return res
@@ -183,7 +179,7 @@ Public Class ExcelCanvasNetOffice
                 Dim res As Integer = -1
                 For i As Integer = 0 To 1048575 'Excel最大行数
                     If (GetColorIndex(i, 0) = COLOR_NON) Then
-                        res = i - 0
+                        res = i
                         Exit For
                     End If
                 Next
@@ -235,19 +231,19 @@ Public Class ExcelCanvasNetOffice
     End Sub
 
     Public Overrides Sub SetColor(y As Integer, x As Integer, dat As System.Drawing.Color)
-        Dim r As String
-        r = GetColumnName2(x + 1) & y + 1
+        Dim address As String
+        address = GetColumnName(x + 1) & y + 1
 
-        Using r2 = _ws.Range(r)
-            r2.Interior.Color = ColorToRGB(dat)
+        Using cell = _ws.Range(address)
+            cell.Interior.Color = ColorToRGB(dat)
             ' Width and height apply to a whole column or row, so they are set once, from row 0
             ' and column 0. A width of 20 gives ColumnWidth 1.2, and a height of 20 gives
             ' RowHeight 15.
             If y = 0 Then
-                r2.ColumnWidth = _cellWidth * WIDTH_CORRECTION
+                cell.ColumnWidth = _cellWidth * WIDTH_CORRECTION
             End If
             If x = 0 Then
-                r2.RowHeight = _cellHeight * _cellCorrectionHeight
+                cell.RowHeight = _cellHeight * _cellCorrectionHeight
             End If
         End Using
     End Sub
@@ -261,7 +257,7 @@ Public Class ExcelCanvasNetOffice
                 Dim res As Integer = -1
                 For i As Integer = 0 To 16383 'Excel最大列数
                     If (GetColorIndex(0, i) = COLOR_NON) Then
-                        res = i - 0
+                        res = i
                         Exit For
                     End If
                 Next
@@ -297,7 +293,7 @@ Public Class ExcelCanvasNetOffice
                                        range.Add(color, New ExcelRangeList())
                                    End If
 
-                                   Dim coord = GetColumnName2(wx + 1) & wy + 1
+                                   Dim coord = GetColumnName(wx + 1) & wy + 1
                                    range(color).Add(coord)
 
                                    If (wy = 0) Then
@@ -335,14 +331,14 @@ Public Class ExcelCanvasNetOffice
                                Dim key = range.Keys.ElementAt(i)
 
                                For j As Integer = 0 To range(key).SplitCount - 1
-                                   Dim add = range(key).ToString(j)
-                                   Using r = _ws.Range(add)
+                                   Dim address = range(key).ToString(j)
+                                   Using r = _ws.Range(address)
                                        Try
                                            r.Interior.Color = ColorToRGB(key)
                                        Catch ex As Exception
                                            ' The wrapped error carries the cell count reached so
                                            ' far and the failing address.
-                                           Throw New NetOfficeExcelException(call_writes, add, ex)
+                                           Throw New NetOfficeExcelException(call_writes, address, ex)
                                        End Try
                                        call_writes += range(key).ReturenCellCount
                                        ' Writing maps to 45..95. With 200 pixels and 100 counted,
