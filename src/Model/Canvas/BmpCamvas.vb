@@ -91,7 +91,7 @@ Namespace Model.Canvas
             End If
 
             ' Bytes per pixel, for example 24 / 8 = 3 or 32 / 8 = 4.
-            _pixcelByteSize = Math.Floor(CDbl(Image.GetPixelFormatSize(_img.PixelFormat)) / 8)
+            _pixcelByteSize = Math.Floor(Image.GetPixelFormatSize(_img.PixelFormat) / 8)
             Dim offset As IntPtr = _bmpData.Scan0
             ' The buffer covers whole rows including padding, stride × height bytes. A 10-pixel
             ' 24-bit row uses 30 bytes but has a stride of 32.
@@ -107,14 +107,12 @@ Namespace Model.Canvas
         ''' <returns></returns>
         ''' <remarks></remarks>
         Public Overrides Function GetColor(y As Integer, x As Integer) As Color
-            Dim stTime As DateTime = DateTime.Now
-
             ' Byte offset of the pixel: row start plus column × bytes per pixel. With stride 32
             ' and 3 bytes, (y=2, x=5) gives 2*32 + 5*3 = 79.
-            Dim stride As Integer = y * _bmpData.Stride + x * _pixcelByteSize
-            Dim r = _pixels(stride + 2)
-            Dim g = _pixels(stride + 1)
-            Dim b = _pixels(stride)
+            Dim offset As Integer = y * _bmpData.Stride + x * _pixcelByteSize
+            Dim r = _pixels(offset + 2)
+            Dim g = _pixels(offset + 1)
+            Dim b = _pixels(offset)
 
             ' In 32-bit data the fourth byte is ignored, so the returned colour is always opaque.
             Return Color.FromArgb(r, g, b)
@@ -158,7 +156,7 @@ Namespace Model.Canvas
             ' from the first three bytes of each pixel. Other depths are reported to the user.
             Select Case depth
                 Case 24, 32
-                    _pixcelByteSize = Math.Floor(CDbl(Image.GetPixelFormatSize(_img.PixelFormat)) / 8)
+                    _pixcelByteSize = Math.Floor(Image.GetPixelFormatSize(_img.PixelFormat) / 8)
                     Dim offset As IntPtr = _bmpData.Scan0
                     ReDim _pixels(_bmpData.Stride * _img.Height - 1)
                     Marshal.Copy(offset, _pixels, 0, _pixels.Length)
@@ -232,10 +230,10 @@ Namespace Model.Canvas
         ''' <param name="dat"></param>
         ''' <remarks></remarks>
         Public Overrides Sub SetColor(y As Integer, x As Integer, dat As Color)
-            Dim stride As Integer = y * _bmpData.Stride + x * _pixcelByteSize
-            _pixels(stride + 2) = dat.R
-            _pixels(stride + 1) = dat.G
-            _pixels(stride) = dat.B
+            Dim offset As Integer = y * _bmpData.Stride + x * _pixcelByteSize
+            _pixels(offset + 2) = dat.R
+            _pixels(offset + 1) = dat.G
+            _pixels(offset) = dat.B
         End Sub
 
         ''' <summary>
@@ -293,7 +291,7 @@ Namespace Model.Canvas
                                        ' Copying is scaled to 95 percent, and 100 is reported only
                                        ' after saving. For 200 pixels, pixel 100 gives
                                        ' floor(100/200*0.95*100) = 47.
-                                       progressPercent = Math.Floor(CDbl(procCnt) / CDbl(allCnt) * 0.95 * 100)
+                                       progressPercent = Math.Floor(procCnt / allCnt * 0.95 * 100)
                                        ' A post happens only when the whole percentage changes, so
                                        ' there are at most 95 posts instead of one per pixel.
                                        If progressPercent <> iLast Then
