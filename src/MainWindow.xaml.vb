@@ -78,7 +78,7 @@ Partial Public Class MainWindow
             GuideFrom, GridFrom, Space1, GuidTo, GridTo, ExpanderSetting, Space2,
             GuidProgress, GridProgress, CurrentWork
         }
-        Dim rtn As Double = 0 + 70
+        Dim rtn As Double = 70
 
         For Each target As UIElement In controls
             ' 高さ累計
